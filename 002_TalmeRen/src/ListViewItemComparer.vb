@@ -1,0 +1,63 @@
+Imports System.Windows.Forms
+Imports System.Collections
+
+Friend Class ListViewItemComparer
+    Implements IComparer
+    Private m_ColumnNumber As Integer
+    Private m_SortOrder As SortOrder
+
+    Public Sub New(ByVal column_number As Integer, ByVal sort_order As SortOrder)
+        m_ColumnNumber = column_number
+        m_SortOrder = sort_order
+    End Sub
+
+    ' Compare the items in the appropriate column
+    ' for objects x and y.
+    Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements IComparer.Compare
+        Dim item_x As ListViewItem = DirectCast(x, ListViewItem)
+        Dim item_y As ListViewItem = DirectCast(y, ListViewItem)
+
+        Dim string_x As String
+        ' SubItems(0) is the item's own text, so column 0 is the first column. A row with too few
+        ' cells compares as an empty string.
+        If item_x.SubItems.Count <= m_ColumnNumber Then
+            string_x = ""
+        Else
+            string_x = item_x.SubItems(m_ColumnNumber).Text
+        End If
+
+        Dim string_y As String
+        If item_y.SubItems.Count <= m_ColumnNumber Then
+            string_y = ""
+        Else
+            string_y = item_y.SubItems(m_ColumnNumber).Text
+        End If
+
+        ' Get the sort order.
+        If m_SortOrder = SortOrder.Ascending Then
+            ' Both cells must pass; a number against text falls through to the date or text test.
+            ' Empty cells count as text.
+            If IsNumeric(string_x) And IsNumeric(string_y) Then
+                Dim value_x As Double = Val(string_x)
+                Return value_x.CompareTo(Val(string_y))
+            ElseIf IsDate(string_x) And IsDate(string_y) Then
+                Dim date_x As DateTime = DateTime.Parse(string_x)
+                Return date_x.CompareTo(DateTime.Parse(string_y))
+            Else
+                Return String.Compare(string_x, string_y)
+            End If
+        Else
+            ' Any order other than Ascending, including None, sorts descending. Swapping x and y
+            ' reverses the result.
+            If IsNumeric(string_x) And IsNumeric(string_y) Then
+                Dim value_y As Double = Val(string_y)
+                Return value_y.CompareTo(Val(string_x))
+            ElseIf IsDate(string_x) And IsDate(string_y) Then
+                Dim date_y As DateTime = DateTime.Parse(string_y)
+                Return date_y.CompareTo(DateTime.Parse(string_x))
+            Else
+                Return String.Compare(string_y, string_x)
+            End If
+        End If
+    End Function
+End Class

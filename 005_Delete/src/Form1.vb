@@ -1,0 +1,125 @@
+Imports System.IO
+Imports System.Data.SqlClient
+
+Partial Public Class Form1
+
+    Dim strBDName As String = "SLISM"
+    Public DbName As String = "SLISM"
+    Public ServarName As String = "workstation.example"
+    Dim strRunExePath As String = CurDir() & "\IxretoMIROVIO.exe"
+    Public DSNName As String = "1"
+
+    ''' <summary>
+    ''' Field initializers run in declaration order, so ServarName and DbName must stay declared
+    ''' above this line. The string is built once, so later changes to either field do not reach
+    ''' it.
+    ''' </summary>
+    Public StrConnString As String = "workstation id= ' " & ServarName & " ';packet size=4096;integrated security=SSPI;initial catalog = '" & DbName & "' ;persist security info=False"
+    ''' <summary>
+    ''' This connects to master because RESTORE cannot run while connected to the database being
+    ''' restored.
+    ''' </summary>
+    Public InitConn As New SqlConnection("workstation id= ' " & ServarName & " ';packet size=4096;integrated security=SSPI;initial catalog = 'master' ;persist security info=False")
+    Dim bFileExit As Boolean = False
+
+    Public Sub New()
+        MyBase.New()
+
+        'This call is required by the Windows Form Designer.
+        InitializeComponent()
+
+        'Add any initialization after the InitializeComponent() call
+        AddHandler Me.Load, AddressOf Form1_Load
+        AddHandler Button2.Click, AddressOf Button2_Click
+        AddHandler Button1.Click, AddressOf Button1_Click
+        AddHandler Button3.Click, AddressOf Button3_Click
+        AddHandler Button4.Click, AddressOf Button4_Click
+        AddHandler Button5.Click, AddressOf Button5_Click
+        AddHandler Button6.Click, AddressOf Button6_Click
+        AddHandler Button7.Click, AddressOf Button7_Click
+        AddHandler Button8.Click, AddressOf Button8_Click
+    End Sub
+
+    <STAThread()> Public Shared Sub Main()
+        Application.Run(New Form1)
+    End Sub
+
+    ''' <summary>
+    ''' Returns 1 if sysdatabases has a row for strBDName, otherwise 0. Only the first row is
+    ''' read.
+    ''' </summary>
+    Private Function fGetValue() As Integer
+        Dim i As Integer = 0
+        Dim ocomm As SqlCommand = New SqlCommand
+        Dim odr As SqlDataReader
+        ' Open throws if the connection is already open, so it is closed first.
+        If SqlConnection1.State = ConnectionState.Open Then SqlConnection1.Close()
+        SqlConnection1.Open()
+        ocomm.CommandType = CommandType.Text
+        ocomm.CommandText = "select * from sysdatabases where name = @name"
+        ocomm.Parameters.AddWithValue("@name", strBDName)
+        ocomm.Connection = SqlConnection1
+        odr = ocomm.ExecuteReader
+        Do While odr.Read
+            If odr.IsDBNull(0) = False Then
+                i = i + 1
+            Else
+                i = 0
+            End If
+            Exit Do
+        Loop
+        odr.Close()
+        SqlConnection1.Close()
+        Return i
+
+    End Function
+
+    Private Sub Label20_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Label20.Click
+        If Not System.IO.File.Exists(CurDir() & "\CompanyName.txt") Then
+            Dim sw As New StreamWriter(CurDir() & "\CompanyName.txt")
+            sw.Close()
+            Me.Close()
+            Process.Start(CurDir() & "\CompanyName.txt")
+
+        Else
+            Me.Close()
+            Process.Start(CurDir() & "\CompanyName.txt")
+        End If
+    End Sub
+
+    Private Sub Button9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button9.Click
+        ' Wait is True, so the form is blocked until cmd exits. The exit code is not read.
+        Shell("C:\Windows\System32\cmd.exe /c net start mssqlserver", AppWinStyle.MinimizedFocus, True)
+        MsgBox("Done")
+    End Sub
+
+    Private Sub Button10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button10.Click
+        Dim sNo As String
+        sNo = InputBox("Enter No")
+        ' The comparison is exact and case-sensitive. A cancelled InputBox returns an empty
+        ' string, so nothing happens.
+        If sNo = "RESTORE_CODE" Then
+            RestoreDB.ShowDialog()
+            ' TextBox1 is filled only by FileOk. A path of 6 or more characters, such as
+            ' "C:\a.b", passes this check.
+            If Len(TextBox1.Text) > 5 Then
+                Dim cmdDB As SqlCommand = New SqlCommand
+                If InitConn.State = ConnectionState.Open Then InitConn.Close()
+                InitConn.Open()
+                cmdDB.CommandType = CommandType.Text
+                cmdDB.CommandText = "RESTORE DATABASE SLISM FROM DISK = @path"
+                cmdDB.Parameters.AddWithValue("@path", Trim(TextBox1.Text))
+                cmdDB.Connection = InitConn
+                cmdDB.ExecuteNonQuery()
+                InitConn.Close()
+                MsgBox("Resotore Done")
+                ' Clearing the box means the next restore needs a new file pick.
+                TextBox1.Text = ""
+            End If
+        End If
+    End Sub
+
+    Private Sub RestoreDB_FileOk(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles RestoreDB.FileOk
+        TextBox1.Text = RestoreDB.FileName
+    End Sub
+End Class
