@@ -2,6 +2,8 @@ namespace NumericTextBox
 {
 	public partial class NumericTextBox : global::System.Windows.Forms.TextBox
 	{
+		//Required by the designer
+		private global::System.ComponentModel.IContainer components = null;
 		//NumericTextBox overrides dispose to clean up the component list.
 		[global::System.Diagnostics.DebuggerNonUserCode()]
 		protected override void Dispose(bool disposing)

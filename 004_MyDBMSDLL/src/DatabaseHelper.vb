@@ -123,6 +123,29 @@ Public Class DatabaseHelper
         End Try
 
     End Function
+    Public Function fnGetValue(ByVal strSelect As String) As String
+        ' The first column of the first row as text; "" when there is no row or it is NULL.
+        Dim cmd As New SqlCommand(strSelect, conn)
+        Dim oValue As Object
+        Try
+            conn.Open()
+            oValue = cmd.ExecuteScalar()
+        Finally
+            conn.Close()
+        End Try
+        If oValue Is Nothing OrElse IsDBNull(oValue) Then Return ""
+        Return oValue.ToString()
+    End Function
+
+    Public Function fnDeleteRecords(ByVal strTableWhere As String)
+        Dim cmd As New SqlCommand("Delete from " & strTableWhere, conn)
+        Try
+            conn.Open()
+            cmd.ExecuteNonQuery()
+        Finally
+            conn.Close()
+        End Try
+    End Function
     Private Function Words_1_999(ByVal num As Integer) As String
 
         ' For example, 342 splits into hundred = 3 and remainder = 42, giving "three hundred

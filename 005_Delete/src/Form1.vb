@@ -74,6 +74,68 @@ Partial Public Class Form1
 
     End Function
 
+    ''' <summary>
+    ''' CompanyName.txt, made by a click on Label20, names up to six companies, one a line; each
+    ''' named company gets its Start Company button.
+    ''' </summary>
+    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        bFileExit = System.IO.File.Exists(CurDir() & "\CompanyName.txt")
+        If bFileExit Then
+            Dim strCompanies() As String = System.IO.File.ReadAllLines(CurDir() & "\CompanyName.txt")
+            Dim btnCompanies() As Button = {Button2, Button3, Button4, Button5, Button6, Button7}
+            Dim i As Integer
+            For i = 0 To Math.Min(strCompanies.Length, btnCompanies.Length) - 1
+                btnCompanies(i).Text = strCompanies(i)
+                btnCompanies(i).Visible = True
+            Next
+        End If
+    End Sub
+
+    Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Process.Start(strRunExePath, "1")
+    End Sub
+
+    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Process.Start(strRunExePath, "2")
+    End Sub
+
+    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Process.Start(strRunExePath, "3")
+    End Sub
+
+    Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Process.Start(strRunExePath, "4")
+    End Sub
+
+    Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Process.Start(strRunExePath, "5")
+    End Sub
+
+    Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Process.Start(strRunExePath, "6")
+    End Sub
+
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        If fGetValue() > 0 Then
+            Dim cmdDB As SqlCommand = New SqlCommand("EXEC sp_detach_db @dbname = @name", SqlConnection1)
+            cmdDB.Parameters.AddWithValue("@name", strBDName)
+            SqlConnection1.Open()
+            cmdDB.ExecuteNonQuery()
+            SqlConnection1.Close()
+            MsgBox("Detach Done")
+        End If
+    End Sub
+
+    Private Sub Button8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        If fGetValue() > 0 Then
+            Dim cmdDB As SqlCommand = New SqlCommand("DROP DATABASE SLISM", SqlConnection1)
+            SqlConnection1.Open()
+            cmdDB.ExecuteNonQuery()
+            SqlConnection1.Close()
+            MsgBox("Drop Done")
+        End If
+    End Sub
+
     Private Sub Label20_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Label20.Click
         If Not System.IO.File.Exists(CurDir() & "\CompanyName.txt") Then
             Dim sw As New StreamWriter(CurDir() & "\CompanyName.txt")

@@ -121,6 +121,46 @@ Public Class Form1
 
     End Sub
 
+    ''' <summary>
+    ''' Runs one statement on SqlConnection1 (catalog master) with the database name as @name and
+    ''' the data files under CurDir() & "\Data" as @mdf and @ldf, then reports it.
+    ''' </summary>
+    Private Sub fnRunOnMaster(ByVal strSql As String, ByVal strDone As String)
+        Dim SQLCMD As New SqlCommand(strSql, SqlConnection1)
+        SQLCMD.Parameters.AddWithValue("@name", strBDName)
+        SQLCMD.Parameters.AddWithValue("@mdf", CurDir() & "\Data\SLISM_Data.MDF")
+        SQLCMD.Parameters.AddWithValue("@ldf", CurDir() & "\Data\SLISM_Log.LDF")
+        If SqlConnection1.State = 1 Then SqlConnection1.Close()
+        SqlConnection1.Open()
+        SQLCMD.ExecuteNonQuery()
+        SqlConnection1.Close()
+        MsgBox(strDone)
+    End Sub
+
+    Private Sub Button4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        fnRunOnMaster("EXEC sp_attach_db @dbname = @name, @filename1 = @mdf, @filename2 = @ldf", "Attach Done")
+    End Sub
+
+    Private Sub Button8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        fnRunOnMaster("EXEC sp_attach_single_file_db @dbname = @name, @physname = @mdf", "Attach Done")
+    End Sub
+
+    Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        fnRunOnMaster("EXEC sp_detach_db @dbname = @name", "Detach Done")
+    End Sub
+
+    Private Sub Button11_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        fnRunOnMaster("EXEC sp_detach_db @dbname = @name, @skipchecks = 'true'", "Detach Done")
+    End Sub
+
+    Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        fnRunOnMaster("DROP DATABASE SLISM", "Drop Done")
+    End Sub
+
+    Private Sub RestoreDB_FileOk(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles RestoreDB.FileOk
+        TextBox1.Text = RestoreDB.FileName
+    End Sub
+
     Private Sub Button10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button10.Click
         Dim StrID As String
         StrID = InputBox("Enter No", "14")
