@@ -1,0 +1,65 @@
+Imports System.Diagnostics
+Imports System.Threading
+
+''' <summary>
+''' Drives the project's forms as a person does: real windows under Xvfb (DISPLAY), keys typed by
+''' xdotool into the window that has the given title.
+''' </summary>
+Module Gui
+    Public ReadOnly BinDir As String = IO.Path.GetDirectoryName(GetType(Gui).Assembly.Location)
+
+    ''' <summary>Waits for a window titled exactly so, focuses it and types the keys (xdotool key names).</summary>
+    Public Function Answer(ByVal title As String, ByVal keys As String, Optional ByVal seconds As Integer = 40) As Boolean
+        Dim id As String = ""
+        Dim until As Date = Now.AddSeconds(seconds)
+        Do While id = "" And Now < until
+            id = Xdo("search --onlyvisible --name ""^" & title & "$""").Split(ControlChars.Lf)(0).Trim()
+            If id = "" Then Thread.Sleep(300)
+        Loop
+        If id = "" Then Return False
+        Thread.Sleep(400)
+        Xdo("windowfocus --sync " & id)
+        Xdo("key --delay 80 " & keys)
+        Return True
+    End Function
+
+    ''' <summary>Answers the dialog from a background thread while the caller's code shows it.</summary>
+    Public Function AnswerLater(ByVal title As String, ByVal keys As String) As Thread
+        Dim t As New Thread(Sub() Answer(title, keys))
+        t.IsBackground = True
+        t.Start()
+        Return t
+    End Function
+
+    Private Function Xdo(ByVal args As String) As String
+        Dim p As Process = Process.Start(New ProcessStartInfo("xdotool", args) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+        Dim s As String = p.StandardOutput.ReadToEnd()
+        p.WaitForExit()
+        Return s
+    End Function
+
+    ''' <summary>
+    ''' Starts one of the built programs with mono in workDir; each (title, keys) pair is answered
+    ''' in turn. Returns what the program wrote to standard output once it ends.
+    ''' </summary>
+    Public Function RunProgram(ByVal exe As String, ByVal args As String, ByVal workDir As String, ByVal ParamArray steps() As String) As String
+        Dim psi As New ProcessStartInfo("mono", """" & IO.Path.Combine(BinDir, exe) & """ " & args) With {.UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = workDir}
+        psi.EnvironmentVariables("MONO_IOMAP") = "all"
+        Dim p As Process = Process.Start(psi)
+        Dim output = p.StandardOutput.ReadToEndAsync()
+        For i As Integer = 0 To steps.Length - 1 Step 2
+            If Not Answer(steps(i), steps(i + 1)) Then
+                p.Kill()
+                Throw New Exception("no window " & steps(i) & "; output: " & output.Result)
+            End If
+        Next
+        If Not p.WaitForExit(40000) Then p.Kill()
+        Return output.Result
+    End Function
+
+    Public Function NewWorkDir() As String
+        Dim d As String = IO.Path.Combine(IO.Path.GetTempPath(), "talmeren-" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(d)
+        Return d
+    End Function
+End Module
