@@ -1,6 +1,9 @@
 Imports System.Diagnostics
 Imports System.Threading
 
+' The tests drive one display and one database, so they run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Drives the project's forms as a person does: real windows under Xvfb (DISPLAY), keys typed by
 ''' xdotool into the window that has the given title.
@@ -8,7 +11,10 @@ Imports System.Threading
 Module Gui
     Public ReadOnly BinDir As String = IO.Path.GetDirectoryName(GetType(Gui).Assembly.Location)
 
-    ''' <summary>Waits for a window titled exactly so, focuses it and types the keys (xdotool key names).</summary>
+    ''' <summary>
+    ''' Waits for a window titled exactly so (a control's window is titled with its text), focuses
+    ''' it and types the keys (xdotool key names), or clicks it when keys is "click".
+    ''' </summary>
     Public Function Answer(ByVal title As String, ByVal keys As String, Optional ByVal seconds As Integer = 40) As Boolean
         Dim id As String = ""
         Dim until As Date = Now.AddSeconds(seconds)
@@ -18,8 +24,12 @@ Module Gui
         Loop
         If id = "" Then Return False
         Thread.Sleep(400)
-        Xdo("windowfocus --sync " & id)
-        Xdo("key --delay 80 " & keys)
+        If keys = "click" Then
+            Xdo("mousemove --window " & id & " 5 5 click 1")
+        Else
+            Xdo("windowfocus --sync " & id)
+            Xdo("key --delay 80 " & keys)
+        End If
         Return True
     End Function
 
@@ -40,7 +50,8 @@ Module Gui
 
     ''' <summary>
     ''' Starts one of the built programs with mono in workDir; each (title, keys) pair is answered
-    ''' in turn. Returns what the program wrote to standard output once it ends.
+    ''' in turn; a step with no keys only waits for its window, then ends the program. Returns what
+    ''' the program wrote to standard output.
     ''' </summary>
     Public Function RunProgram(ByVal exe As String, ByVal args As String, ByVal workDir As String, ByVal ParamArray steps() As String) As String
         Dim psi As New ProcessStartInfo("mono", """" & IO.Path.Combine(BinDir, exe) & """ " & args) With {.UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = workDir}
@@ -48,12 +59,15 @@ Module Gui
         Dim p As Process = Process.Start(psi)
         Dim output = p.StandardOutput.ReadToEndAsync()
         For i As Integer = 0 To steps.Length - 1 Step 2
-            If Not Answer(steps(i), steps(i + 1)) Then
+            If steps(i + 1) = "" AndAlso Answer(steps(i), "Shift") Then
+                p.Kill()
+            ElseIf Not Answer(steps(i), steps(i + 1)) Then
                 p.Kill()
                 Throw New Exception("no window " & steps(i) & "; output: " & output.Result)
             End If
         Next
         If Not p.WaitForExit(40000) Then p.Kill()
+        p.WaitForExit()
         Return output.Result
     End Function
 
