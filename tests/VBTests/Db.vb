@@ -1,5 +1,3 @@
-Imports System.Data.SqlClient
-
 ''' <summary>Reads and sets up the test's data through the SQL Server stand-in, as the programs reach it.</summary>
 Module Db
     Public Const Master As String = "integrated security=SSPI;initial catalog=master"
@@ -7,7 +5,7 @@ Module Db
 
     Public Function Rows(ByVal connection As String, ByVal sql As String, ByVal ParamArray values() As Object) As List(Of Object())
         Dim result As New List(Of Object())
-        Using cn As New SqlConnection(connection), cmd As New SqlCommand(sql, cn)
+        Using cn As New SqlClient.SqlConnection(connection), cmd As New SqlClient.SqlCommand(sql, cn)
             For i As Integer = 0 To values.Length - 1
                 cmd.Parameters.AddWithValue("@p" & i, values(i))
             Next

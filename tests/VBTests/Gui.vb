@@ -1,6 +1,3 @@
-Imports System.Diagnostics
-Imports System.Threading
-
 ' The tests drive one display and one database, so they run one at a time.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
@@ -9,7 +6,7 @@ Imports System.Threading
 ''' xdotool into the window that has the given title.
 ''' </summary>
 Module Gui
-    Public ReadOnly BinDir As String = IO.Path.GetDirectoryName(GetType(Gui).Assembly.Location)
+    Public ReadOnly BinDir As String = IO.Path.GetDirectoryName(New Uri(GetType(Gui).Assembly.CodeBase).LocalPath)
 
     ''' <summary>
     ''' Waits for a window titled exactly so (a control's window is titled with its text), focuses
@@ -62,12 +59,14 @@ Module Gui
             If steps(i + 1) = "" AndAlso Answer(steps(i), "Shift") Then
                 p.Kill()
             ElseIf Not Answer(steps(i), steps(i + 1)) Then
-                p.Kill()
+                If Not p.HasExited Then p.Kill()
                 Throw New Exception("no window " & steps(i) & "; output: " & output.Result)
             End If
         Next
-        If Not p.WaitForExit(40000) Then p.Kill()
-        p.WaitForExit()
+        If Not p.WaitForExit(40000) Then
+            p.Kill()
+            Throw New Exception("the program did not end; output: " & output.Result)
+        End If
         Return output.Result
     End Function
 
