@@ -187,7 +187,7 @@ Public Class Recordset
 
         ' The update and delete target is the first whitespace-separated token after the first
         ' FROM: "SELECT a FROM dbo.T WHERE x=1" gives "dbo.T".
-        Dim r1 As New System.Text.RegularExpressions.Regex("\s{1,}FROM\s{1,}")
+        Dim r1 As New System.Text.RegularExpressions.Regex("\s{1,}FROM\s{1,}", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
         Dim r2 As New System.Text.RegularExpressions.Regex("[^ ]+")
 
         match1 = r1.Match(mSelectString)
@@ -285,6 +285,8 @@ Public Class Recordset
             mEOF = False
             mBOF = False
 
+            ' A negative position counts back from the last row: -1 is row RecordCount.
+            If AbsolutePosition < 0 Then AbsolutePosition = mRecordCount + 1 + AbsolutePosition
             mAbsolutePosition = AbsolutePosition
 
             Return True
@@ -311,6 +313,8 @@ Public Class Recordset
         RelativeAbsolutePosition = mAbsolutePosition + RelativePosition
         ' From -1 the offset counts from position 0, as at BOF: moving +2 gives position 2.
         If mAbsolutePosition = -1 Then RelativeAbsolutePosition = RelativeAbsolutePosition + 1
+        ' Past the end the cursor stands after the last row, so the offset counts from RecordCount + 1.
+        If mAbsolutePosition = -1 And mEOF And Not mBOF Then RelativeAbsolutePosition = mRecordCount + 1 + RelativePosition
 
         cmd.CommandText = "FETCH RELATIVE " & CStr(RelativePosition) & " FROM crsr"
 

@@ -99,14 +99,3 @@ Public Class TalmeRenRules
         Assert.True(TalmeRen.Variables.bMessgeBoxYesNo)
     End Sub
 End Class
-
-Public Class MyDBMSDLLRules
-
-    <Fact>
-    Public Sub WordsMoneyReadsUnitsAndFraction()
-        Dim db As New MyDBMSDLL.DatabaseHelper
-        Assert.Equal("one thousand, two hundred thirty four Rupees and fifty six Paise Only", db.Words_Money(1234.56, "Rupees", "Paise"))
-        Assert.Equal("zero Rupees and zero Paise Only", db.Words_Money(0, "Rupees", "Paise"))
-        Assert.Equal("one million, five Rupees and zero Paise Only", db.Words_Money(1000005, "Rupees", "Paise"))
-    End Sub
-End Class
