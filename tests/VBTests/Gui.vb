@@ -53,6 +53,8 @@ Module Gui
     Public Function RunProgram(ByVal exe As String, ByVal args As String, ByVal workDir As String, ByVal ParamArray steps() As String) As String
         Dim psi As New ProcessStartInfo("mono", """" & IO.Path.Combine(BinDir, exe) & """ " & args) With {.UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = workDir}
         psi.EnvironmentVariables("MONO_IOMAP") = "all"
+        ' Mono's file dialog opens in the folder it last used, kept under HOME; a fresh HOME opens it in workDir.
+        psi.EnvironmentVariables("HOME") = workDir
         Dim p As Process = Process.Start(psi)
         Dim output = p.StandardOutput.ReadToEndAsync()
         For i As Integer = 0 To steps.Length - 1 Step 2
