@@ -115,25 +115,27 @@ Partial Public Class Form1
         Process.Start(strRunExePath, "6")
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    ''' <summary>
+    ''' Runs one statement on SqlConnection1 with the database name as @name, only when fGetValue()
+    ''' finds the database, then reports it.
+    ''' </summary>
+    Private Sub fnRunIfFound(ByVal strSql As String, ByVal strDone As String)
         If fGetValue() > 0 Then
-            Dim cmdDB As SqlCommand = New SqlCommand("EXEC sp_detach_db @dbname = @name", SqlConnection1)
+            Dim cmdDB As SqlCommand = New SqlCommand(strSql, SqlConnection1)
             cmdDB.Parameters.AddWithValue("@name", strBDName)
             SqlConnection1.Open()
             cmdDB.ExecuteNonQuery()
             SqlConnection1.Close()
-            MsgBox("Detach Done")
+            MsgBox(strDone)
         End If
     End Sub
 
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        fnRunIfFound("EXEC sp_detach_db @dbname = @name", "Detach Done")
+    End Sub
+
     Private Sub Button8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        If fGetValue() > 0 Then
-            Dim cmdDB As SqlCommand = New SqlCommand("DROP DATABASE SLISM", SqlConnection1)
-            SqlConnection1.Open()
-            cmdDB.ExecuteNonQuery()
-            SqlConnection1.Close()
-            MsgBox("Drop Done")
-        End If
+        fnRunIfFound("DROP DATABASE SLISM", "Drop Done")
     End Sub
 
     Private Sub Label20_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Label20.Click
