@@ -38,6 +38,11 @@ Module Gui
         Return t
     End Function
 
+    ''' <summary>Raises a control's key or click event (method "OnKeyDown", "OnKeyPress", "OnClick") as a keystroke would.</summary>
+    Public Sub Press(ByVal target As Control, ByVal e As EventArgs, ByVal method As String)
+        GetType(Control).GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, New Object() {e})
+    End Sub
+
     Private Function Xdo(ByVal args As String) As String
         Dim p As Process = Process.Start(New ProcessStartInfo("xdotool", args) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
         Dim s As String = p.StandardOutput.ReadToEnd()

@@ -60,10 +60,9 @@ Namespace LibraryJobs
         Public Sub MessageBoxClosesOnEnterOnly()
             Dim f As New MyDBMSDLL.frmMessageBox
             f.Show()
-            Dim keyDown = Sub(k As Keys) GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, New Object() {New KeyEventArgs(k)})
-            keyDown(Keys.Escape)
+            Gui.Press(f, New KeyEventArgs(Keys.Escape), "OnKeyDown")
             Assert.True(f.Visible)
-            keyDown(Keys.Enter)
+            Gui.Press(f, New KeyEventArgs(Keys.Enter), "OnKeyDown")
             Assert.False(f.Visible)
         End Sub
 

@@ -42,10 +42,6 @@ Public Class TalmeRenRules
         Assert.True(asc.Compare(New ListViewItem("only"), row("a")) < 0)
     End Sub
 
-    Private Shared Sub Press(ByVal target As Control, ByVal e As EventArgs, ByVal method As String)
-        GetType(Control).GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(target, New Object() {e})
-    End Sub
-
     Private Shared Function Refused(ByVal box As TextBox, ByVal text As String, ByVal caret As Integer, ByVal ch As Char) As Boolean
         box.Text = text
         box.SelectionStart = caret
