@@ -8,7 +8,7 @@ Module Variables
     ''' </summary>
     Public AppPath As String = CurDir()
     Public pfdFileSavePath As String = CurDir() & "\PDF\"
-    Public ServarName As String = "dbhost.example"
+    Public ServarName As String = My.Settings.ServarName
     Public DbName As String = "SLISM"
     Public iGlobleKeyTypeNo As Integer = 1
     ''' <summary>
@@ -16,15 +16,15 @@ Module Variables
     ''' </summary>
     Public DSNName As String = "1"
     ''' <summary>
-    ''' Built once from ServarName and DbName when the module loads. Changing those fields later
-    ''' does not alter this string or the connections below. Uses Windows authentication, so it
-    ''' carries no user name or password.
+    ''' Built once from ServarName (the server that TalmeRen.exe.config names) and DbName when the
+    ''' module loads. Changing those fields later does not alter this string or the connections
+    ''' below. Uses Windows authentication, so it carries no user name or password.
     ''' </summary>
-    Public StrConnString As String = "workstation id= ' " & ServarName & " ';packet size=4096;integrated security=SSPI;initial catalog = '" & DbName & "' ;persist security info=False"
+    Public StrConnString As String = "data source=" & ServarName & ";packet size=4096;integrated security=SSPI;initial catalog = '" & DbName & "' ;persist security info=False"
     ''' <summary>
     ''' Opens master rather than DbName.
     ''' </summary>
-    Public InitConn As New SqlConnection("workstation id= ' " & ServarName & " ';packet size=4096;integrated security=SSPI;initial catalog = 'master' ;persist security info=False")
+    Public InitConn As New SqlConnection("data source=" & ServarName & ";packet size=4096;integrated security=SSPI;initial catalog = 'master' ;persist security info=False")
     ''' <summary>
     ''' Separate connections let a command run while a reader is open on another, since one
     ''' SqlConnection without MARS carries only one open reader.

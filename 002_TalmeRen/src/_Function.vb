@@ -67,17 +67,19 @@ Module _Function
             QREncoder.QRCodeEncodeMode = QRCodeEncoder.ENCODE_MODE.ALPHA_NUMERIC
             QREncoder.QRCodeErrorCorrect = QRCodeEncoder.ERROR_CORRECTION.L
 
-            ' If encoding fails, the message is shown and barcodeImage keeps the image from the
-            ' last successful call.
+            ' If encoding fails, the message is shown and Nothing is returned, so the image of an
+            ' earlier call is not taken for this data.
             Try
                 'create the image and save it
                 QRimg = QREncoder.Encode(inputData)
                 QRbitmap = New Bitmap(QRimg)
+                QRimg.Dispose()
                 barcodeImage = QRbitmap
 
             Catch ex As Exception
                 'error occured
                 MsgBox(ex.Message)
+                barcodeImage = Nothing
             End Try
         End If
         Return barcodeImage
@@ -86,7 +88,7 @@ Module _Function
 
     ''' <summary>
     ''' Version 6, byte mode, scale 2: byte mode accepts any characters, so longer mixed-case text
-    ''' fits. Empty input is handled as in GenerateBarcode.
+    ''' fits. Empty input and encoding errors are handled as in GenerateBarcode.
     ''' </summary>
     Public Function GenerateBarcodeIRN(ByVal inputData As String) As Bitmap
         If inputData.Length <= 0 Then
@@ -104,11 +106,13 @@ Module _Function
                 'create the image and save it
                 QRimg = QREncoder.Encode(inputData)
                 QRbitmap = New Bitmap(QRimg)
+                QRimg.Dispose()
                 barcodeImage = QRbitmap
 
             Catch ex As Exception
                 'error occured
                 MsgBox(ex.Message)
+                barcodeImage = Nothing
             End Try
         End If
         Return barcodeImage
@@ -142,12 +146,14 @@ Module _Function
         Dim graphicsHandle As System.Drawing.Graphics = System.Drawing.Graphics.FromImage(newImage)
         graphicsHandle.InterpolationMode = System.Drawing.Drawing2D.InterpolationMode.HighQualityBicubic
         graphicsHandle.DrawImage(image, 0, 0, width, height)
+        graphicsHandle.Dispose()
 
         Return newImage
     End Function
     ''' <summary>
     ''' The title is set only when strReportsTitle11 is non-empty, so otherwise the control keeps
-    ''' whatever title it already had. When DSNName is "1", the report's stored connection is used.
+    ''' whatever title it already had. When DSNName is "1", the report's stored connection is used;
+    ''' otherwise the one that TalmeRen.exe.config names as ReportConnect.
     ''' Any error shows its description and skips the remaining steps.
     ''' </summary>
     Public Sub fnShowReport1(ByVal StrPathNameTT As String, ByVal strSelectionTT As String, ByVal CR2 As AxCrystal.AxCrystalReport, Optional ByVal strStorePath As String = "", Optional ByVal strEmailSubject As String = "")
@@ -162,7 +168,7 @@ Module _Function
         End If
         CR2.ReportFileName = StrPathNameTT
         If Not Trim(DSNName) = "1" Then
-            CR2.Connect = "uid=sa;pwd=<password>;driver={SQL Server};server=dbhost.example,11339;database=SLISM;dsn="
+            CR2.Connect = My.Settings.ReportConnect
         End If
         CR2.SelectionFormula = strSelectionTT
         ' Action = 1 runs the report. The formula is cleared afterwards so the next report shown
@@ -187,7 +193,7 @@ displogin:
         End If
         CR2.ReportFileName = StrPathNameTT
         If Not Trim(DSNName) = "1" Then
-            CR2.Connect = "uid=sa;pwd=<password>;driver={SQL Server};server=dbhost.example,11339;database=SLISM;dsn="
+            CR2.Connect = My.Settings.ReportConnect
         End If
         CR2.SelectionFormula = strSelectionTT
         CR2.Action = 1

@@ -20,6 +20,7 @@ Public Class clGetSSLIHWinfo
         For Each mo In moSearch.Get
             strID = mo("processorId").ToString
         Next
+        moSearch.Dispose()
 
         Return strID
     End Function
@@ -45,6 +46,8 @@ Public Class clGetSSLIHWinfo
             ' Strips separators, e.g. "00:1A:2B:3C:4D:5E" becomes "001A2B3C4D5E".
             macAddress = macAddress.Replace(":", String.Empty)
         Next
+        objMOC.Dispose()
+        objMC.Dispose()
 
         Return macAddress
     End Function
@@ -56,10 +59,12 @@ Public Class clGetSSLIHWinfo
         Dim moi As ManagementObject
         For Each moi In s.Get()
 
-            HDDSerialNumber = moi("SerialNumber").ToString().Trim()
+            ' A disk may report no serial number; Convert.ToString gives "" for it.
+            HDDSerialNumber = Convert.ToString(moi("SerialNumber")).Trim()
             HDDModel = moi("Model").ToString().Trim()
 
         Next
+        s.Dispose()
         ' Serial and model of the last fixed disk enumerated are joined with no separator.
         HDDID = HDDSerialNumber & HDDModel
         Return HDDID
@@ -76,6 +81,8 @@ Public Class clGetSSLIHWinfo
             ' As with the processor, the last board enumerated wins.
             strID = mo("SerialNumber")
         Next
+        moReturn.Dispose()
+        moSearch.Dispose()
         Return strID
     End Function
 End Class

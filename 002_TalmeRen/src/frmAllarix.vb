@@ -135,6 +135,8 @@ Public Class frmAllarix
         End If
         Exit Sub
 ErrPart:
+        ' A failed insert leaves its connection open: close it.
+        If KonekceDBT IsNot Nothing Then KonekceDBT.Close()
         MsgBox(Err.Description)
     End Sub
 End Class

@@ -13,6 +13,7 @@ Public Class frmIRNQRCode
         Dim strIDEN As String
         Dim strIDENValue As String
         Dim arrstrTemp() As String
+        Dim KonekceDB As SqlConnection
 
 
         myArgs = System.Environment.GetCommandLineArgs()
@@ -41,7 +42,7 @@ Public Class frmIRNQRCode
                 Dim barCodeArray As Byte()
                 barCodeArray = bmpBarcode.ToArray()
 
-                Dim KonekceDB As New SqlConnection(StrConnString)
+                KonekceDB = New SqlConnection(StrConnString)
                 Dim SqlInsert As String = "INSERT INTO S_ImageStorage(iSrNo,iINo,c001Type,gImage,c050Remarks) VALUES(@nSrNo,@iINo,@c001Type,@gImage,@c050Remarks) "
 
                 Dim Command As New SqlCommand(SqlInsert, KonekceDB)
@@ -67,6 +68,8 @@ Public Class frmIRNQRCode
 
         Exit Sub
 ErrPart:
+        ' A failed insert leaves its connection open: close it.
+        If KonekceDB IsNot Nothing Then KonekceDB.Close()
         MsgBox(Err.Description)
     End Sub
 End Class

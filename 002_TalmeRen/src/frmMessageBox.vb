@@ -64,8 +64,11 @@ Public Class frmMessageBox
     ''' </summary>
     Private Sub frmMessageBox_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
         Dim buttonPath As New System.Drawing.Drawing2D.GraphicsPath()
+        Dim oldRegion As Region = Me.Region
         buttonPath.AddEllipse(0, 0, Me.ClientSize.Width, Me.ClientSize.Height)
         Me.Region = New Region(buttonPath)
+        buttonPath.Dispose()
+        If oldRegion IsNot Nothing Then oldRegion.Dispose()
     End Sub
 
     Private Sub LblMess_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LblMess.Click

@@ -66,11 +66,11 @@ Public Class frmMessageBoxIn
     End Sub
 
     ''' <summary>
-    ''' KeyPreview routes keys here before the text box. Enter stores Val of the text and Escape
-    ''' stores 0, as Cancel does.
+    ''' KeyPreview routes keys here before the text box. Enter stores Val of the text when it is
+    ''' above zero, as the text box asks, and Escape stores 0, as Cancel does.
     ''' </summary>
     Private Sub frmMessageBoxIn_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
-        If (e.KeyCode = Keys.Enter) Then
+        If (e.KeyCode = Keys.Enter) And Val(txtChoice.Text) > 0 Then
             iInputBoxChiceGlob = Val(txtChoice.Text)
             Me.Close()
         ElseIf (e.KeyCode = Keys.Escape) Then

@@ -32,7 +32,7 @@ Public Class DatabaseHelper
     Dim ServarName As String = "dbserver.example"
     Dim DbName As String = "master"
     Dim DSNName As String = "master"
-    Dim Str As String = "workstation id= ' " & ServarName & " ';packet size=4096;integrated security=SSPI;initial catalog = '" & DbName & "' ;persist security info=False"
+    Dim Str As String = "data source=" & ServarName & ";packet size=4096;integrated security=SSPI;initial catalog = '" & DbName & "' ;persist security info=False"
     Dim InitConn As New SqlConnection("user id=sa;data source='" & ServarName & "'")
     Dim conn As New SqlConnection(Str)
     Dim conn1 As New SqlConnection(Str)
@@ -59,7 +59,7 @@ Public Class DatabaseHelper
             ServarName = ServerName
             Me.DbName = DBName
             Me.DSNName = DSNName
-            Str = "workstation id= ' " & ServarName & " ';packet size=4096;integrated security=SSPI;initial catalog = '" & DBName & "' ;persist security info=False"
+            Str = "data source=" & ServarName & ";packet size=4096;integrated security=SSPI;initial catalog = '" & DBName & "' ;persist security info=False"
         Else
             Str = DSNName
         End If
@@ -110,11 +110,13 @@ Public Class DatabaseHelper
             conn.Open()
             BackupComm.Connection = conn
             BackupComm.ExecuteNonQuery()
+            Return True
 
         Catch ex As Exception
-            ' Failures are reported with a message box and not rethrown, so callers cannot
-            ' tell whether the backup succeeded.
-            MsgBox("Can't Backup Data ", vbCritical, "Can not Backup Data")
+            ' Failures are reported with a message box that gives the reason, and False is
+            ' returned, so callers can tell that the backup failed.
+            MsgBox("Can't Backup Data " & ex.Message, vbCritical, "Can not Backup Data")
+            Return False
 
         Finally
             ' Closing in Finally means the next call can Open the same connection again, even

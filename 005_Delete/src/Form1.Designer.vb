@@ -200,7 +200,7 @@ Partial Public Class Form1
         'RestoreDB
         '
         Me.RestoreDB.DefaultExt = "bak"
-        Me.RestoreDB.Filter = """backup file|*.mirovio|All Files|*.*"""
+        Me.RestoreDB.Filter = "backup file|*.mirovio|All Files|*.*"
         Me.RestoreDB.Title = "Restore "
         '
         'TextBox1

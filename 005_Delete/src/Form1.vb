@@ -174,11 +174,18 @@ Partial Public Class Form1
                 cmdDB.CommandText = "RESTORE DATABASE SLISM FROM DISK = @path"
                 cmdDB.Parameters.AddWithValue("@path", Trim(TextBox1.Text))
                 cmdDB.Connection = InitConn
-                cmdDB.ExecuteNonQuery()
-                InitConn.Close()
+                ' A failed restore shows why; the connection is closed and the box cleared
+                ' either way, so the next restore needs a new file pick.
+                Try
+                    cmdDB.ExecuteNonQuery()
+                Catch ex As Exception
+                    MsgBox(ex.Message)
+                    Exit Sub
+                Finally
+                    InitConn.Close()
+                    TextBox1.Text = ""
+                End Try
                 MsgBox("Resotore Done")
-                ' Clearing the box means the next restore needs a new file pick.
-                TextBox1.Text = ""
             End If
         End If
     End Sub

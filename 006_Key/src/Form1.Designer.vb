@@ -158,7 +158,7 @@ Partial Class Form1
         'RestoreDB
         '
         Me.RestoreDB.DefaultExt = "bak"
-        Me.RestoreDB.Filter = """backup file|*.mirovio|All Files|*.*"""
+        Me.RestoreDB.Filter = "backup file|*.mirovio|All Files|*.*"
         Me.RestoreDB.Title = "Restore "
         '
         'Button8

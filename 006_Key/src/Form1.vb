@@ -26,11 +26,12 @@ Public Class Form1
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         Dim SW As New StreamWriter("c:\Rpt.bat")
-        SW.WriteLine("COPY " + CurDir() + "\dll\*.* C:\WINDOWS\system32\*.*")
+        ' The source folder is quoted, so a path with spaces stays one argument.
+        SW.WriteLine("COPY """ + CurDir() + "\dll\*.*"" C:\WINDOWS\system32\*.*")
         SW.Close()
-        ' Shell does not wait for the batch to finish. The regsvr32 calls below expect the files
-        ' to be in system32 already.
-        Shell("c:\Rpt.bat", vbHide, False)
+        ' Shell waits for the batch to finish, so the regsvr32 calls below find the files in
+        ' system32.
+        Shell("c:\Rpt.bat", vbHide, True)
         MsgBox("Copy done")
         Shell("regsvr32.exe C:\WINDOWS\system32\HDSNLib.dll ", vbMinimizedFocus)
         Shell("regsvr32.exe C:\WINDOWS\system32\MSFLXGRD.OCX ", vbMinimizedFocus)
@@ -44,9 +45,9 @@ Public Class Form1
         Dim SW As New StreamWriter("c:\Rpt.bat")
         ' TextBox1 names the folder under C:\WINDOWS. With the default "SysWOW64", the target is
         ' C:\WINDOWS\SysWOW64.
-        SW.WriteLine("COPY " + CurDir() + "\dll\*.* C:\WINDOWS\" + Trim(TextBox1.Text) + "\*.*")
+        SW.WriteLine("COPY """ + CurDir() + "\dll\*.*"" C:\WINDOWS\" + Trim(TextBox1.Text) + "\*.*")
         SW.Close()
-        Shell("c:\Rpt.bat", vbHide, False)
+        Shell("c:\Rpt.bat", vbHide, True)
         MsgBox("Copy done")
         Shell("regsvr32.exe C:\WINDOWS\" + Trim(TextBox1.Text) + "\HDSNLib.dll ", vbMinimizedFocus)
         Shell("regsvr32.exe C:\WINDOWS\" + Trim(TextBox1.Text) + "\MSFLXGRD.OCX ", vbMinimizedFocus)
@@ -59,7 +60,7 @@ Public Class Form1
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
         Dim SW As New StreamWriter("c:\RptFont.bat")
-        SW.WriteLine("COPY " + CurDir() + "\font\*.* C:\WINDOWS\Fonts\*.*")
+        SW.WriteLine("COPY """ + CurDir() + "\font\*.*"" C:\WINDOWS\Fonts\*.*")
         SW.Close()
         Shell("c:\RptFont.bat", vbHide, False)
     End Sub
@@ -157,19 +158,15 @@ Public Class Form1
         fnRunOnMaster("DROP DATABASE SLISM", "Drop Done")
     End Sub
 
-    Private Sub RestoreDB_FileOk(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles RestoreDB.FileOk
-        TextBox1.Text = RestoreDB.FileName
-    End Sub
-
     Private Sub Button10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button10.Click
         Dim StrID As String
         StrID = InputBox("Enter No", "14")
         If StrID = "MataPita" Then
             TextBox1.Visible = True
             Me.RestoreDB.ShowDialog()
-            ' TextBox1 holds the backup path here. Text of 5 characters or fewer skips the
-            ' restore.
-            If Len(TextBox1.Text) > 5 Then
+            ' The picked file is the backup; a cancelled pick leaves no name, which skips the
+            ' restore, as does a name of 5 characters or fewer.
+            If Len(RestoreDB.FileName) > 5 Then
                 Dim SQLCMD As New SqlCommand
                 ' State 1 is ConnectionState.Open. Closing first keeps Open from throwing on a
                 ' connection that is already open.
@@ -180,15 +177,22 @@ Public Class Form1
                 SQLCMD.CommandType = CommandType.Text
 
                 SQLCMD.CommandText = "RESTORE DATABASE SLISM FROM DISK = @BackupPath"
-                SQLCMD.Parameters.AddWithValue("@BackupPath", Trim(TextBox1.Text))
+                SQLCMD.Parameters.AddWithValue("@BackupPath", Trim(RestoreDB.FileName))
                 SQLCMD.Connection = SqlConnection1
 
-                SQLCMD.ExecuteNonQuery()
-                SqlConnection1.Close()
+                ' A failed restore shows why, and the connection is closed either way.
+                Try
+                    SQLCMD.ExecuteNonQuery()
+                Catch ex As Exception
+                    MsgBox(ex.Message)
+                    Exit Sub
+                Finally
+                    SqlConnection1.Close()
+                End Try
                 MsgBox("Resotore Done")
-                ' Clearing the box means the next click restores nothing until a new path is
-                ' entered.
-                TextBox1.Text = ""
+                ' Clearing the name means the next click restores nothing until a new file is
+                ' picked.
+                RestoreDB.FileName = ""
             End If
         End If
 

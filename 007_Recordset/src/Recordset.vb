@@ -121,20 +121,28 @@ Public Class Recordset
         cnn = New SqlClient.SqlConnection(mConnectionString)
         cmd = cnn.CreateCommand
         cnn.Open()
+        ' The fields of an earlier select are not this one's.
+        mFields.Clear()
 
-        ' The count wraps the query as a derived table, so the select must be valid there (for
-        ' example, every column named). RecordCount is taken once, before the cursor opens, and is
-        ' not refreshed by later moves.
-        cmd.CommandText = "SELECT COUNT(*) FROM (" & mSelectString & ") tbl"
-        mRecordCount = CInt(cmd.ExecuteScalar())
+        Try
+            ' The count wraps the query as a derived table, so the select must be valid there (for
+            ' example, every column named). RecordCount is taken once, before the cursor opens, and is
+            ' not refreshed by later moves.
+            cmd.CommandText = "SELECT COUNT(*) FROM (" & mSelectString & ") tbl"
+            mRecordCount = CInt(cmd.ExecuteScalar())
 
-        ' The cursor name is fixed and lives on this connection, so every fetch, update and delete
-        ' must run through this command on this connection.
-        cmd.CommandText = "DECLARE crsr SCROLL CURSOR FOR " & mSelectString
-        cmd.ExecuteNonQuery()
+            ' The cursor name is fixed and lives on this connection, so every fetch, update and delete
+            ' must run through this command on this connection.
+            cmd.CommandText = "DECLARE crsr SCROLL CURSOR FOR " & mSelectString
+            cmd.ExecuteNonQuery()
 
-        cmd.CommandText = "OPEN crsr"
-        cmd.ExecuteNonQuery()
+            cmd.CommandText = "OPEN crsr"
+            cmd.ExecuteNonQuery()
+        Catch
+            ' A select that can't run leaves no connection open.
+            cnn.Close()
+            Throw
+        End Try
 
         GetTableName()
 
@@ -186,9 +194,9 @@ Public Class Recordset
         Dim match2 As System.Text.RegularExpressions.Match
 
         ' The update and delete target is the first whitespace-separated token after the first
-        ' FROM: "SELECT a FROM dbo.T WHERE x=1" gives "dbo.T".
+        ' FROM: "SELECT a FROM dbo.T WHERE x=1" gives "dbo.T", as does a line break after dbo.T.
         Dim r1 As New System.Text.RegularExpressions.Regex("\s{1,}FROM\s{1,}", System.Text.RegularExpressions.RegexOptions.IgnoreCase)
-        Dim r2 As New System.Text.RegularExpressions.Regex("[^ ]+")
+        Dim r2 As New System.Text.RegularExpressions.Regex("\S+")
 
         match1 = r1.Match(mSelectString)
         match2 = r2.Match(mSelectString.Substring(match1.Index + match1.Length))
@@ -416,16 +424,20 @@ Public Class Recordset
 
         cmd.CommandText = "DELETE " & TableName & " WHERE CURRENT OF crsr"
 
-        Try
-            cmd.ExecuteNonQuery()
-        Catch
-        End Try
+        ' A row that can't be deleted raises its error to the caller.
+        cmd.ExecuteNonQuery()
 
-        ' Reopening recounts the rows and returns to the same position number, which now holds the
-        ' row after the deleted one.
+        ' Reopening the cursor on this connection, inside any transaction set, recounts the rows and
+        ' returns to the same position number, which now holds the row after the deleted one.
         If Refresh Then
-            Close(False)
-            Open()
+            cmd.CommandText = "CLOSE crsr"
+            cmd.ExecuteNonQuery()
+            cmd.CommandText = "SELECT COUNT(*) FROM (" & mSelectString & ") tbl"
+            mRecordCount = CInt(cmd.ExecuteScalar())
+            cmd.CommandText = "OPEN crsr"
+            cmd.ExecuteNonQuery()
+            ' As after Open, the cursor stands before the first row.
+            mBOF = True
             MoveAbsolute(pos)
         Else
             ' RELATIVE 0 refetches at the current cursor position without reopening, so

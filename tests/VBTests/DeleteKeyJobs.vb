@@ -133,7 +133,9 @@ Public Class DeleteKeyJobs
             Dim mdf As String = IO.Path.Combine(work, "SLISM_Data.MDF")
             IO.File.Copy(original & ".keep", mdf)
             Rows(Master, "EXEC sp_attach_single_file_db @dbname = @p0, @physname = @p1", "SLISM", mdf)
+            ' A cancelled pick restores nothing; the next pick is restored.
             RunProgram("Key.exe", "", work, "Drop Database", "click", "Key", "Return",
+                       "Resore DB", "click", "14", Typed("MataPita"), "Restore ", "Escape",
                        "Resore DB", "click", "14", Typed("MataPita"), "Restore ", Typed(backup), "Key", "Return", KeyForm, "")
             Assert.False(IO.File.Exists(mdf))
             Assert.Equal(1, MarkedRows())

@@ -7,7 +7,10 @@ Namespace LibraryJobs
             Db.Rows(Db.SLISM, "insert into S_ImageStorage (iSrNo, iINo, c001Type) values (@p0, 1, 'N'), (@p1, 1, 'Q')", 900001, 900002)
             Try
                 Dim helper As New MyDBMSDLL.DatabaseHelper
-                helper.fnSetParam(TalmeRen.Variables.AppPath, TalmeRen.Variables.ServarName, TalmeRen.Variables.DbName, TalmeRen.Variables.DSNName)
+                ' The tests reach the server on this machine, where TalmeRen.exe.config names another.
+                helper.fnSetParam(TalmeRen.Variables.AppPath, "localhost", TalmeRen.Variables.DbName, TalmeRen.Variables.DSNName)
+                ' TalmeRen's own connections go to the server that its setting names.
+                Assert.Equal(TalmeRen.Variables.ServarName, TalmeRen.Variables.conn.DataSource)
                 Assert.Equal("900002", helper.fnGetValue("Select Max(iSrNo) from S_ImageStorage"))
                 helper.fnDeleteRecords("S_ImageStorage where c001Type = 'Q' and iSrNo > 900000")
                 Assert.Equal(900001, Db.Rows(Db.SLISM, "select iSrNo from S_ImageStorage where iSrNo > 900000").Single()(0))
@@ -20,7 +23,7 @@ Namespace LibraryJobs
         Public Sub BackUpDataBaseCopiesSlismIntoAFolderItMakes()
             Dim folder As String = IO.Path.Combine(Gui.NewWorkDir(), "Backup")
             Dim helper As New MyDBMSDLL.DatabaseHelper
-            helper.fnSetParam(CurDir(), "dbhost.example", "SLISM", "1")
+            helper.fnSetParam(CurDir(), "localhost", "SLISM", "1")
             helper.fnBackUpDataBase(folder, "SLISM")
             Assert.Equal(IO.File.ReadAllBytes(Db.SlismFile()), IO.File.ReadAllBytes(IO.Path.Combine(folder, "SLISM.bak")))
         End Sub
@@ -31,7 +34,7 @@ Namespace LibraryJobs
             ' A folder in the backup file's place makes BACKUP DATABASE fail.
             IO.Directory.CreateDirectory(IO.Path.Combine(folder, "SLISM.bak"))
             Dim helper As New MyDBMSDLL.DatabaseHelper
-            helper.fnSetParam(CurDir(), "dbhost.example", "SLISM", "1")
+            helper.fnSetParam(CurDir(), "localhost", "SLISM", "1")
             Dim answering = Gui.AnswerLater("Can not Backup Data", "Return")
             helper.fnBackUpDataBase(folder, "SLISM")
             Assert.True(answering.Join(5000))
@@ -119,6 +122,10 @@ Namespace LibraryJobs
             OffRows(True, True)
             Assert.False(rs.MoveNext() Or rs.MovePrevious() Or rs.MoveFirst() Or rs.MoveLast() Or rs.MoveAbsolute(1) Or rs.MoveRelative(1))
             OffRows(True, True)
+            rs.Close()
+            ' A select that can't run leaves nothing open.
+            Assert.ThrowsAny(Of SqlClient.SqlException)(Sub() rs.Open("SELECT id FROM NoSuchTable"))
+            Assert.False(rs.IsOpen)
         End Sub
 
         <Fact>
@@ -180,7 +187,7 @@ Namespace LibraryJobs
 
         <Fact>
         Public Sub UpdateWritesTheCurrentRowOnlyAndFetchingGoesOn()
-            rs.Open("select id, name, flag, amount, dt from RsTest order by id", Db.SLISM)
+            rs.Open("select id, name, flag, amount, dt from RsTest" & vbCrLf & vbTab & "order by id", Db.SLISM)
             rs.MoveAbsolute(2)
             rs("name") = "deux"
             rs("flag") = True
@@ -191,6 +198,13 @@ Namespace LibraryJobs
             Assert.Equal("one,deux,three", Names())
             Assert.True(rs.MoveNext())
             AtRow(3, 3)
+            rs.Close()
+            ' Opened again on fewer columns, Update writes those alone.
+            rs.Open("SELECT id, name FROM RsTest WHERE id = 1")
+            rs.MoveFirst()
+            rs("name") = "uno"
+            rs.Update()
+            Assert.Equal(New Object() {"uno", True, 1.5}, Db.Rows(Db.SLISM, "select name, flag, amount from RsTest where id = 1")(0))
         End Sub
 
         <Fact>
@@ -208,6 +222,8 @@ Namespace LibraryJobs
             rs.Delete(True)
             Assert.Equal(0, rs.RecordCount)
             OffRows(True, True)
+            ' With no row left to delete, Delete fails aloud.
+            Assert.ThrowsAny(Of SqlClient.SqlException)(Sub() rs.Delete())
         End Sub
 
         <Fact>
@@ -219,7 +235,10 @@ Namespace LibraryJobs
             rs("name") = "changed"
             rs.Update()
             rs.MoveNext()
-            rs.Delete()
+            rs.Delete(True)
+            ' The refresh reopens the cursor inside the transaction, which sees the row gone.
+            Assert.Equal(2, rs.RecordCount)
+            AtRow(2, 3)
             tx.Rollback()
             Assert.Equal("one,two,three", Names())
         End Sub

@@ -15,8 +15,26 @@ Public Class TalmeRenRules
         Assert.Same(before, TalmeRen._Function.GenerateBarcode(""))
         answering.Join()
         answering = Gui.AnswerLater("TalmeRen", "Return")
-        Assert.Same(before, TalmeRen._Function.GenerateBarcode("lower case"))
+        ' Text that can't be encoded gives no image, not the last one made.
+        Assert.Null(TalmeRen._Function.GenerateBarcode("lower case"))
         answering.Join()
+    End Sub
+
+    <Fact>
+    Public Sub ReportWithoutItsOwnConnectionTakesTheConfiguredOne()
+        Dim report As New AxCrystal.AxCrystalReport
+        report.EndInit()
+        Dim output As New IO.StringWriter, console As IO.TextWriter = System.Console.Out
+        TalmeRen.Variables.DSNName = "0"
+        TalmeRen.My.MySettings.Default("ReportConnect") = "driver={SQL Server};server=localhost;database=SLISM;Trusted_Connection=Yes;dsn="
+        System.Console.SetOut(output)
+        Try
+            TalmeRen._Function.fnShowReport2("Reports\ItemBarCodeQr.rpt", "", report)
+        Finally
+            System.Console.SetOut(console)
+            TalmeRen.Variables.DSNName = "1"
+        End Try
+        Assert.Contains("connect=driver={SQL Server};server=localhost;database=SLISM;Trusted_Connection=Yes;dsn=", output.ToString())
     End Sub
 
     <Fact>

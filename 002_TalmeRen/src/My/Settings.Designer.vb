@@ -39,6 +39,24 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("dbhost.example")> _
+        Public ReadOnly Property ServarName() As String
+            Get
+                Return CType(Me("ServarName"), String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("")> _
+        Public ReadOnly Property ReportConnect() As String
+            Get
+                Return CType(Me("ReportConnect"), String)
+            End Get
+        End Property
     End Class
 End Namespace
 
