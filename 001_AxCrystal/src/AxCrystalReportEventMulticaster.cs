@@ -14,7 +14,6 @@ namespace AxCrystal
 		///  Constructor takes the owning control.
 		/// </summary>
 		public AxCrystalReportEventMulticaster(AxCrystalReport parent) {
-			// Stored without a null check.
 			this.parent = parent;
 		}
 	}
