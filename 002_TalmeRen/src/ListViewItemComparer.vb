@@ -38,11 +38,9 @@ Friend Class ListViewItemComparer
             ' Both cells must pass; a number against text falls through to the date or text test.
             ' Empty cells count as text.
             If IsNumeric(string_x) And IsNumeric(string_y) Then
-                Dim value_x As Double = Val(string_x)
-                Return value_x.CompareTo(Val(string_y))
+                Return Val(string_x).CompareTo(Val(string_y))
             ElseIf IsDate(string_x) And IsDate(string_y) Then
-                Dim date_x As DateTime = DateTime.Parse(string_x)
-                Return date_x.CompareTo(DateTime.Parse(string_y))
+                Return DateTime.Parse(string_x).CompareTo(DateTime.Parse(string_y))
             Else
                 Return String.Compare(string_x, string_y)
             End If
@@ -50,11 +48,9 @@ Friend Class ListViewItemComparer
             ' Any order other than Ascending, including None, sorts descending. Swapping x and y
             ' reverses the result.
             If IsNumeric(string_x) And IsNumeric(string_y) Then
-                Dim value_y As Double = Val(string_y)
-                Return value_y.CompareTo(Val(string_x))
+                Return Val(string_y).CompareTo(Val(string_x))
             ElseIf IsDate(string_x) And IsDate(string_y) Then
-                Dim date_y As DateTime = DateTime.Parse(string_y)
-                Return date_y.CompareTo(DateTime.Parse(string_x))
+                Return DateTime.Parse(string_y).CompareTo(DateTime.Parse(string_x))
             Else
                 Return String.Compare(string_y, string_x)
             End If

@@ -34,7 +34,7 @@ Module Variables
     Public conn2 As New SqlConnection(StrConnString)
     Public dreader As SqlDataReader
     Public dreader1 As SqlDataReader
-    Public myDatabase As New DatabaseHelper()
+    Public MyDatabase As New DatabaseHelper()
     Public frmMesageBoxT As New frmMessageBox
     Public frmInputBoxT As New frmMessageBoxIn
     Public _DateValue As New DateTimePicker

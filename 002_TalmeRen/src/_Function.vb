@@ -62,8 +62,8 @@ Module _Function
             QREncoder = New QRCodeEncoder
             QREncoder.QRCodeForegroundColor = System.Drawing.Color.Black
             QREncoder.QRCodeBackgroundColor = System.Drawing.Color.White
-            QREncoder.QRCodeScale = CInt("1")
-            QREncoder.QRCodeVersion = CInt("1")
+            QREncoder.QRCodeScale = 1
+            QREncoder.QRCodeVersion = 1
             QREncoder.QRCodeEncodeMode = QRCodeEncoder.ENCODE_MODE.ALPHA_NUMERIC
             QREncoder.QRCodeErrorCorrect = QRCodeEncoder.ERROR_CORRECTION.L
 
@@ -97,8 +97,8 @@ Module _Function
             QREncoder = New QRCodeEncoder
             QREncoder.QRCodeForegroundColor = System.Drawing.Color.Black
             QREncoder.QRCodeBackgroundColor = System.Drawing.Color.White
-            QREncoder.QRCodeScale = CInt("2")
-            QREncoder.QRCodeVersion = CInt("6")
+            QREncoder.QRCodeScale = 2
+            QREncoder.QRCodeVersion = 6
             QREncoder.QRCodeEncodeMode = QRCodeEncoder.ENCODE_MODE.BYTE
             QREncoder.QRCodeErrorCorrect = QRCodeEncoder.ERROR_CORRECTION.L
 

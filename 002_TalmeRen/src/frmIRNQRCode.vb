@@ -38,7 +38,7 @@ Public Class frmIRNQRCode
                 Dim nSrNo As Integer
                 ' The new serial is one above the current highest; if no number comes back, Val
                 ' gives 0 and the row gets 1.
-                nSrNo = Val(MYDATABASE.fnGetValue("Select Max(iSrNo) from S_ImageStorage")) + 1
+                nSrNo = Val(MyDatabase.fnGetValue("Select Max(iSrNo) from S_ImageStorage")) + 1
                 Dim barCodeArray As Byte()
                 barCodeArray = bmpBarcode.ToArray()
 
