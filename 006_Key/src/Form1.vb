@@ -18,7 +18,7 @@ Public Class Form1
         AddHandler Button11.Click, AddressOf Button11_Click
     End Sub
 
-    Private Declare Function SQLConfigDataSource Lib "ODBCCP32.DLL" (ByVal hwndParent As Integer, ByVal ByValfRequest As Integer, ByVal lpszDriver As String, ByVal lpszAttributes As String) As Integer
+    Private Declare Function SQLConfigDataSource Lib "ODBCCP32.DLL" (ByVal hwndParent As Integer, ByVal fRequest As Integer, ByVal lpszDriver As String, ByVal lpszAttributes As String) As Integer
 
     Const vbAPINull As Integer = &O0
     Const ODBC_ADD_DSN As Short = 1
@@ -91,7 +91,6 @@ Public Class Form1
     End Sub
     Private Sub Button5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button5.Click
 
-        Dim strBDName As String = "SLISM"
         Dim strDriver As String = "SQL Server"
         Dim lResult As Integer
         ' SQLConfigDataSource takes the attributes as key=value pairs, each ending in a null
@@ -131,7 +130,7 @@ Public Class Form1
         SQLCMD.Parameters.AddWithValue("@name", strBDName)
         SQLCMD.Parameters.AddWithValue("@mdf", CurDir() & "\Data\SLISM_Data.MDF")
         SQLCMD.Parameters.AddWithValue("@ldf", CurDir() & "\Data\SLISM_Log.LDF")
-        If SqlConnection1.State = 1 Then SqlConnection1.Close()
+        If SqlConnection1.State = ConnectionState.Open Then SqlConnection1.Close()
         SqlConnection1.Open()
         SQLCMD.ExecuteNonQuery()
         SqlConnection1.Close()
@@ -168,9 +167,8 @@ Public Class Form1
             ' restore, as does a name of 5 characters or fewer.
             If Len(RestoreDB.FileName) > 5 Then
                 Dim SQLCMD As New SqlCommand
-                ' State 1 is ConnectionState.Open. Closing first keeps Open from throwing on a
-                ' connection that is already open.
-                If SqlConnection1.State = 1 Then SqlConnection1.Close()
+                ' Closing first keeps Open from throwing on a connection that is already open.
+                If SqlConnection1.State = ConnectionState.Open Then SqlConnection1.Close()
                 ' The connection's catalog is master, because SQL Server cannot restore a database
                 ' while connected to it.
                 SqlConnection1.Open()
