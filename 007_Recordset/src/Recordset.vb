@@ -149,7 +149,7 @@ Public Class Recordset
         ' The recordset starts before the first row; -1 marks "not on a row". Both BOF and EOF are
         ' true only when the result is empty.
         mBOF = True
-        mEOF = CBool(mRecordCount = 0)
+        mEOF = (mRecordCount = 0)
         mAbsolutePosition = -1
     End Sub
 
@@ -362,7 +362,7 @@ Public Class Recordset
 
         For i = 0 To dr.FieldCount - 1
             ' A failed fetch leaves the previous row's values in Fields.
-            Fields(dr.GetName(i).ToString()) = dr(i)
+            Fields(dr.GetName(i)) = dr(i)
         Next i
 
         dr.Close()
@@ -370,7 +370,7 @@ Public Class Recordset
     End Function
 
     Public Sub Update()
-        Dim a As Boolean = False
+        Dim fieldAdded As Boolean = False
         Dim stm As String = "UPDATE " & TableName & " SET"
         Dim i As Integer
 
@@ -379,7 +379,7 @@ Public Class Recordset
         For i = 1 To mFields.Count
             ' The rowstat field is never written back.
             If Me.FieldNames(i) = "rowstat" Then Continue For
-            If a Then stm &= ","
+            If fieldAdded Then stm &= ","
             Dim paramName As String = "@p" & CStr(i)
             ' Doubling "]" keeps a field name inside its brackets.
             stm &= " [" & Me.FieldNames(i).Replace("]", "]]") & "]=" & paramName
@@ -387,7 +387,7 @@ Public Class Recordset
             ' DBNull makes the parameter send SQL NULL.
             If fld Is Nothing Then fld = DBNull.Value
             cmd.Parameters.Add(New SqlClient.SqlParameter(paramName, fld))
-            a = True
+            fieldAdded = True
         Next i
 
         stm &= " WHERE CURRENT OF crsr"
@@ -405,7 +405,7 @@ Public Class Recordset
         If fld Is Nothing OrElse TypeOf fld Is DBNull Then
             Return "NULL"
         ElseIf TypeOf fld Is String Then
-            Return "'" & CStr(fld).ToString.Replace("'", "''") & "'"
+            Return "'" & CStr(fld).Replace("'", "''") & "'"
         ElseIf TypeOf fld Is Date Then
             Return "'" & CDate(fld).ToString("MM/dd/yyyy HH\:mm\:ss", System.Globalization.CultureInfo.InvariantCulture) & "'"
         ElseIf TypeOf fld Is Boolean Then
