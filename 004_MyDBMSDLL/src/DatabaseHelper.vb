@@ -32,10 +32,10 @@ Public Class DatabaseHelper
     Dim ServarName As String = "dbserver.example"
     Dim DbName As String = "master"
     Dim DSNName As String = "master"
-    Dim Str As String = "data source=" & ServarName & ";packet size=4096;integrated security=SSPI;initial catalog = '" & DbName & "' ;persist security info=False"
+    Dim StrConnString As String = "data source=" & ServarName & ";packet size=4096;integrated security=SSPI;initial catalog = '" & DbName & "' ;persist security info=False"
     Dim InitConn As New SqlConnection("user id=sa;data source='" & ServarName & "'")
-    Dim conn As New SqlConnection(Str)
-    Dim conn1 As New SqlConnection(Str)
+    Dim conn As New SqlConnection(StrConnString)
+    Dim conn1 As New SqlConnection(StrConnString)
     Dim SaveDB = New SaveFileDialog
     Dim BackupComm As New SqlCommand
 
@@ -59,18 +59,18 @@ Public Class DatabaseHelper
             ServarName = ServerName
             Me.DbName = DBName
             Me.DSNName = DSNName
-            Str = "data source=" & ServarName & ";packet size=4096;integrated security=SSPI;initial catalog = '" & DBName & "' ;persist security info=False"
+            StrConnString = "data source=" & ServarName & ";packet size=4096;integrated security=SSPI;initial catalog = '" & DBName & "' ;persist security info=False"
         Else
-            Str = DSNName
+            StrConnString = DSNName
         End If
 
-        ' The connections were built from the field defaults, so they are rebuilt once Str
+        ' The connections were built from the field defaults, so they are rebuilt once StrConnString
         ' holds the new settings.
         InitConn = New SqlConnection("user id=sa;data source='" & ServarName & "'")
 
-        conn = New SqlConnection(Str)
+        conn = New SqlConnection(StrConnString)
 
-        conn1 = New SqlConnection(Str)
+        conn1 = New SqlConnection(StrConnString)
 
         SaveDB.DefaultExt = "bak"
         SaveDB.Filter = """bakeup file|*.bak|All Files|*.*"""
@@ -276,8 +276,6 @@ Public Class DatabaseHelper
         Else
             read_pais = read_pais & " " & str2
         End If
-        Dim read_num_pais As String = read_num & " and " & read_pais & " Only"
-        read_num_pais = read_num_pais
-        Words_Money = read_num_pais
+        Words_Money = read_num & " and " & read_pais & " Only"
     End Function
 End Class
